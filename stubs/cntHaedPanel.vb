@@ -77,7 +77,7 @@ Namespace cntHaedPanel
             mlblNAME(0).SetBounds(intW \ 5, 2, intW * 3 \ 5, 40)
             mlblNAME(2).Location = New Point(intW - mlblNAME(2).PreferredWidth - 6, 6)
             mlblDATE.Location = New Point(intW - mlblDATE.PreferredWidth - 6, intY2)
-            Dim intX As Integer = 6
+            Dim intX As Integer = intW \ 3          '左下は画面側の処理区分表示
             For intI As Integer = 3 To 9
                 mlblNAME(intI).Location = New Point(intX, intY2)
                 intX += mlblNAME(intI).PreferredWidth + If(intI Mod 2 = 0 AndAlso intI < 8, 24, 4)

@@ -12,9 +12,10 @@ Public Module modTestTool
     Public ReadOnly gstrDir As String = AppDomain.CurrentDomain.BaseDirectory
 
     Public glstMsg As New List(Of String)               '表示されたメッセージ
-    Private mqueAnswer As New Queue(Of Func(Of Form, Boolean))
+    Private mqueAnswer As New Queue(Of KeyValuePair(Of Type, Action(Of Form)))
     Private mobjTimer As Windows.Forms.Timer
-    Private mstrScreenXml As String
+    Private mexDialog As Exception                       'ダイアログでの失敗
+    Private mlstDialog As New List(Of Form)              '応えた画面（終了時に破棄する。Mono はファイナライザーで落ちるため）
 
     '--UI スレッド（テストはすべて同じ STA スレッドで動かす）
     Private mqueWork As New Concurrent.BlockingCollection(Of Action)
@@ -50,7 +51,8 @@ Public Module modTestTool
     ''' 設定・画面定義・DB を初期状態にして画面を開き、act の後で閉じる
     ''' </summary>
     Public Sub subRun(ByVal act As Action(Of frmMT0510B), Optional ByVal strSetting As String = "",
-                      Optional ByVal strSQL As String = "", Optional ByVal blnClose As Boolean = True)
+                      Optional ByVal strSQL As String = "", Optional ByVal blnClose As Boolean = True,
+                      Optional ByVal actOpen As Action = Nothing)
         subReset(strSetting)
         If strSQL <> "" Then subExec(strSQL)
         subUI(Sub()
@@ -59,12 +61,19 @@ Public Module modTestTool
                       AddHandler mobjTimer.Tick, AddressOf subTick
                       mobjTimer.Start()
                   End If
+                  If actOpen IsNot Nothing Then actOpen()
                   Dim frm As New frmMT0510B(New clsCommDB.mclsCommDB)
                   Try
                       frm.Show()
                       subPump(800)
                       act(frm)
+                      If mexDialog IsNot Nothing Then Throw mexDialog
                   Finally
+                      mexDialog = Nothing
+                      For Each f As Form In mlstDialog
+                          f.Dispose()
+                      Next
+                      mlstDialog.Clear()
                       If blnClose AndAlso Not frm.IsDisposed Then frm.Close()
                       mqueAnswer.Clear()
                       subPump(100)
@@ -76,9 +85,7 @@ Public Module modTestTool
         glstMsg.Clear()
         mqueAnswer.Clear()
         '画面定義を出荷時に戻す
-        Dim strFile As String = IO.Path.Combine(gstrDir, "INI", "MT0510_特売入力.xml")
-        If mstrScreenXml Is Nothing Then mstrScreenXml = IO.File.ReadAllText(strFile)
-        IO.File.WriteAllText(strFile, mstrScreenXml)
+        IO.File.Copy(IO.Path.Combine(gstrDir, "出荷時", "MT0510_特売入力.xml"), IO.Path.Combine(gstrDir, "INI", "MT0510_特売入力.xml"), True)
         IO.File.WriteAllText(IO.Path.Combine(gstrDir, "INI", "共通設定.xml"), fncSetting(strSetting))
         subExec(IO.File.ReadAllText(IO.Path.Combine(gstrDir, "MT0510B.sql")) & "
 INSERT INTO TENPO VALUES (1, 1, '本店'), (1, 2, '駅前店'), (1, 3, '港店');
@@ -144,18 +151,14 @@ INSERT INTO SYOHN (KAISYA, TENPO, CD, NM, BUMON, URITAX, DKIN, UKIN, DKINS, UKIN
     ''' 次のメッセージボックスに answer で応える
     ''' </summary>
     Public Sub subMsg(ByVal answer As DialogResult)
-        subOnDialog(Of Form)(Sub(frm) frm.DialogResult = answer)
+        mqueAnswer.Enqueue(New KeyValuePair(Of Type, Action(Of Form))(Nothing, Sub(frm) frm.DialogResult = answer))
     End Sub
 
     ''' <summary>
     ''' 次に開く T の画面で act を行う
     ''' </summary>
     Public Sub subOnDialog(Of T As Form)(ByVal act As Action(Of T))
-        mqueAnswer.Enqueue(Function(frm As Form)
-                               If Not TypeOf frm Is T Then Return False
-                               act(CType(frm, T))
-                               Return True
-                           End Function)
+        mqueAnswer.Enqueue(New KeyValuePair(Of Type, Action(Of Form))(GetType(T), Sub(frm) act(CType(frm, T))))
     End Sub
 
     Private Sub subTick(sender As Object, e As EventArgs)
@@ -168,14 +171,34 @@ INSERT INTO SYOHN (KAISYA, TENPO, CD, NM, BUMON, URITAX, DKIN, UKIN, DKINS, UKIN
         If blnMsg Then
             glstMsg.Add(CStr(frm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm)))
         End If
-        If mqueAnswer.Count > 0 AndAlso mqueAnswer.Peek()(frm) Then
-            mqueAnswer.Dequeue()
+        If mqueAnswer.Count > 0 AndAlso If(mqueAnswer.Peek().Key Is Nothing, blnMsg, mqueAnswer.Peek().Key.IsInstanceOfType(frm)) Then
+            '応答の中で開くダイアログにも応えられるよう、タイマーの外で行う
+            Dim act As Action(Of Form) = mqueAnswer.Dequeue().Value
+            If Not blnMsg AndAlso Not mlstDialog.Contains(frm) Then mlstDialog.Add(frm)
+            frm.BeginInvoke(New Action(Sub()
+                                           Try
+                                               act(frm)
+                                           Catch ex As Exception
+                                               mexDialog = ex
+                                               frm.Close()
+                                           End Try
+                                       End Sub))
         ElseIf blnMsg Then
             frm.DialogResult = DialogResult.OK
         Else
             glstMsg.Add("予定外の画面: " & frm.GetType().Name)
             frm.Close()
         End If
+    End Sub
+
+    ''' <summary>
+    ''' 特売番号・名称を入れ終了時刻で Enter（新規なら "*" 行、既存なら明細を表示）
+    ''' </summary>
+    Public Sub subSale(ByVal frm As frmMT0510B, ByVal strCD As String, Optional ByVal strNM As String = "")
+        subType(frm.txtTOKUBAI, strCD, frm.txtTOKUBAI_NM)
+        If strNM <> "" Then subType(frm.txtTOKUBAI_NM, strNM, frm.txtSTIME_To)
+        frm.txtSTIME_To.Focus()
+        subKey(frm.txtSTIME_To, Keys.Enter)
     End Sub
 
     '--キー操作
