@@ -41,4 +41,9 @@ Public Class frmMCalender
         Me.Close()
     End Sub
 
+    Protected Overrides Sub OnFormClosed(e As FormClosedEventArgs)
+        MyBase.OnFormClosed(e)
+        Me.Owner = Nothing      'Mono は親の残った画面をファイナライザーで破棄すると落ちる
+    End Sub
+
 End Class

@@ -322,7 +322,7 @@ Partial Public Class frmMT0510B
                     sub画面項目セット処理()
                     sub画面初期化(True)
                 End If
-                設定 = Nothing
+                設定.Dispose()
                 CntFP.cntsubFP_Disp(E初期化)
                 subSetFocus_KeyControl()
 

@@ -53,4 +53,9 @@ Public Class frmMT0510B_配信
         Me.DialogResult = DialogResult.Cancel
     End Sub
 
+    Protected Overrides Sub OnFormClosed(e As FormClosedEventArgs)
+        MyBase.OnFormClosed(e)
+        Me.Owner = Nothing      'Mono は親の残った画面をファイナライザーで破棄すると落ちる
+    End Sub
+
 End Class

@@ -437,6 +437,8 @@ Namespace GrapeCity.Win.ElTabelle
         Friend Function fncGetValue(intRow As Integer, intCol As Integer) As Object
             Dim objCell As DataGridViewCell = fncCell(intRow, intCol)
             If objCell Is Nothing OrElse TypeOf objCell.Value Is DBNull Then Return Nothing
+            ' 入力中のアクティブセルは入力中の文字（LeaveCell の中の重複チェックはこれを見る）
+            If intRow = mintRow AndAlso intCol = mintCol AndAlso fncEditing() Then Return If(EditingControl.Text = "", Nothing, EditingControl.Text)
             Return objCell.Value
         End Function
         Friend Sub subSetValue(intRow As Integer, intCol As Integer, objValue As Object)
@@ -449,10 +451,12 @@ Namespace GrapeCity.Win.ElTabelle
                     Conversion.Val(objValue) <> 0, Convert.ToBoolean(objValue, CultureInfo.InvariantCulture))
             End If
             objCell.Value = objValue
+            If intRow = mintRow AndAlso intCol = mintCol AndAlso fncEditing() Then EditingControl.Text = Convert.ToString(objValue, CultureInfo.CurrentCulture)
         End Sub
-        Friend Function fncGetActiveText() As String
-            If fncEditing() Then Return EditingControl.Text
-            Return Convert.ToString(fncGetValue(mintRow, mintCol), CultureInfo.CurrentCulture)
+        Friend Function fncGetActiveText() As String   ' 数値セルは空でも "0"
+            Dim strText As String = Convert.ToString(fncGetValue(mintRow, mintCol), CultureInfo.CurrentCulture)
+            If strText = "" AndAlso fncKind(mintCol) = CellKind.Number Then Return "0"
+            Return strText
         End Function
         Friend Sub subSetActiveText(strValue As String)
             If fncEditing() Then EditingControl.Text = strValue Else subSetValue(mintRow, mintCol, strValue)

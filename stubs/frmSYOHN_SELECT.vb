@@ -129,6 +129,11 @@ Namespace frmSYOHN_SELECT
             Me.Close()
         End Sub
 
+        Protected Overrides Sub OnFormClosed(e As FormClosedEventArgs)
+            MyBase.OnFormClosed(e)
+            Me.Owner = Nothing      'Mono は親の残った画面をファイナライザーで破棄すると落ちる
+        End Sub
+
     End Class
 
 End Namespace

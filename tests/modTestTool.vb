@@ -15,7 +15,6 @@ Public Module modTestTool
     Private mqueAnswer As New Queue(Of KeyValuePair(Of Type, Action(Of Form)))
     Private mobjTimer As Windows.Forms.Timer
     Private mexDialog As Exception                       'ダイアログでの失敗
-    Private mlstDialog As New List(Of Form)              '応えた画面（終了時に破棄する。Mono はファイナライザーで落ちるため）
 
     '--UI スレッド（テストはすべて同じ STA スレッドで動かす）
     Private mqueWork As New Concurrent.BlockingCollection(Of Action)
@@ -70,10 +69,6 @@ Public Module modTestTool
                       If mexDialog IsNot Nothing Then Throw mexDialog
                   Finally
                       mexDialog = Nothing
-                      For Each f As Form In mlstDialog
-                          f.Dispose()
-                      Next
-                      mlstDialog.Clear()
                       If blnClose AndAlso Not frm.IsDisposed Then frm.Close()
                       mqueAnswer.Clear()
                       subPump(100)
@@ -174,7 +169,6 @@ INSERT INTO SYOHN (KAISYA, TENPO, CD, NM, BUMON, URITAX, DKIN, UKIN, DKINS, UKIN
         If mqueAnswer.Count > 0 AndAlso If(mqueAnswer.Peek().Key Is Nothing, blnMsg, mqueAnswer.Peek().Key.IsInstanceOfType(frm)) Then
             '応答の中で開くダイアログにも応えられるよう、タイマーの外で行う
             Dim act As Action(Of Form) = mqueAnswer.Dequeue().Value
-            If Not blnMsg AndAlso Not mlstDialog.Contains(frm) Then mlstDialog.Add(frm)
             frm.BeginInvoke(New Action(Sub()
                                            Try
                                                act(frm)
@@ -199,6 +193,24 @@ INSERT INTO SYOHN (KAISYA, TENPO, CD, NM, BUMON, URITAX, DKIN, UKIN, DKINS, UKIN
         If strNM <> "" Then subType(frm.txtTOKUBAI_NM, strNM, frm.txtSTIME_To)
         frm.txtSTIME_To.Focus()
         subKey(frm.txtSTIME_To, Keys.Enter)
+    End Sub
+
+    ''' <summary>
+    ''' 明細のアクティブセルに入力して Return（次の入力セルへ）
+    ''' </summary>
+    Public Sub subInput(ByVal frm As frmMT0510B, ByVal strText As String)
+        frm.mrsMEISAI.ActiveCell.Text = strText
+        frm.mrsMEISAI.KeyAction(GrapeCity.Win.ElTabelle.MKeyAction.NextInputCell)
+        subPump(50)
+    End Sub
+
+    ''' <summary>
+    ''' 明細のセルをクリック
+    ''' </summary>
+    Public Sub subClick(ByVal frm As frmMT0510B, ByVal intRow As Integer, ByVal intCol As Integer)
+        GetType(DataGridView).GetMethod("OnCellMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm.mrsMEISAI,
+            {New DataGridViewCellMouseEventArgs(intCol, intRow, 5, 5, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))})
+        subPump(50)
     End Sub
 
     '--キー操作
