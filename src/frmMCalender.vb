@@ -18,7 +18,7 @@ Public Class frmMCalender
         Me.Text = "カレンダー"
         Me.ClientSize = New Size(250, 212)
         Me.FormBorderStyle = FormBorderStyle.FixedDialog
-        Me.StartPosition = FormStartPosition.CenterParent
+        Me.StartPosition = FormStartPosition.CenterScreen
         Me.AcceptButton = btnOK
         Me.CancelButton = btnCancel
         Me.Controls.AddRange(New Control() {calDate, btnOK, btnCancel})

@@ -18,7 +18,7 @@ Public Class frmMT0510B_配信
         Me.Text = "配信店舗選択"
         Me.ClientSize = New Size(320, 352)
         Me.FormBorderStyle = FormBorderStyle.FixedDialog
-        Me.StartPosition = FormStartPosition.CenterParent
+        Me.StartPosition = FormStartPosition.CenterScreen
         Me.CancelButton = btnCancel
         Me.Controls.AddRange(New Control() {clbTenpo, btnOK, btnCancel})
     End Sub

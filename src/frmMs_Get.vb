@@ -36,7 +36,7 @@ Public Class frmMs_Get
     Public Sub New()
         Me.Text = "マスター検索"
         Me.ClientSize = New Size(390, 460)
-        Me.StartPosition = FormStartPosition.CenterParent
+        Me.StartPosition = FormStartPosition.CenterScreen
         Me.KeyPreview = True
         Me.CancelButton = btnCancel
         btnOK.Location = New Point(210, 428)

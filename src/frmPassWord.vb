@@ -16,7 +16,7 @@ Public Class frmPassWord
         Me.Text = "パスワード"
         Me.ClientSize = New Size(240, 90)
         Me.FormBorderStyle = FormBorderStyle.FixedDialog
-        Me.StartPosition = FormStartPosition.CenterParent
+        Me.StartPosition = FormStartPosition.CenterScreen
         Me.AcceptButton = btnOK
         Me.CancelButton = btnCancel
         Me.Controls.AddRange(New Control() {New Label With {.Text = "パスワード :", .Location = New Point(16, 19), .AutoSize = True},

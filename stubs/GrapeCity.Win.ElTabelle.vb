@@ -540,6 +540,14 @@ Namespace GrapeCity.Win.ElTabelle
         Protected Overrides Sub OnCellValidating(e As DataGridViewCellValidatingEventArgs)   ' DataGridView 自身による値の確定は止める（確定は subCommit だけ）
             e.Cancel = True
         End Sub
+        ' Mono の DataGridView は入力中のキーを親（フォームの KeyPreview）へ回さないため、ここで回す
+        Protected Overrides Function ProcessKeyPreview(ByRef m As Message) As Boolean
+            If EditingControl IsNot Nothing AndAlso m.HWnd = EditingControl.Handle AndAlso Parent IsNot Nothing Then
+                Dim objArgs() As Object = {m}
+                If CBool(GetType(Control).GetMethod("ProcessKeyPreview", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Parent, objArgs)) Then Return True
+            End If
+            Return MyBase.ProcessKeyPreview(m)
+        End Function
         Protected Overrides Function ProcessDataGridViewKey(e As KeyEventArgs) As Boolean   ' DataGridView 独自のキー処理はしない（ProcessCmdKey で処理する）
             Return e.Handled
         End Function

@@ -125,8 +125,8 @@ Namespace cntFkeyPanel
             If frm.ActiveControl IsNot Me AndAlso ctlOld IsNot Nothing Then ctlOld.Focus()   'チェックNG時は戻す
         End Sub
 
-        Protected Overrides Sub OnResize(e As EventArgs)
-            MyBase.OnResize(e)
+        Protected Overrides Sub OnLayout(e As LayoutEventArgs)   '画面の拡大縮小の後にも並べ直す
+            MyBase.OnLayout(e)
             subLayout()
         End Sub
 

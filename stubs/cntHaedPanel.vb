@@ -63,8 +63,8 @@ Namespace cntHaedPanel
             subLayout()
         End Sub
 
-        Protected Overrides Sub OnResize(e As EventArgs)
-            MyBase.OnResize(e)
+        Protected Overrides Sub OnLayout(e As LayoutEventArgs)   '画面の拡大縮小の後にも並べ直す
+            MyBase.OnLayout(e)
             subLayout()
         End Sub
 

@@ -42,7 +42,7 @@ Namespace frmSYOHN_SELECT
         Public Sub New()
             Me.Text = "商品選択"
             Me.ClientSize = New Size(580, 412)
-            Me.StartPosition = FormStartPosition.CenterParent
+            Me.StartPosition = FormStartPosition.CenterScreen
             Me.CancelButton = btnCancel
             Me.Controls.AddRange(New Control() {New Label With {.Text = "店舗", .Location = New Point(10, 11), .AutoSize = True},
                                                 txtTENPO, rbn定価, rbn売単価, btn検索, dgvSYOHN, btnOK, btnCancel})
