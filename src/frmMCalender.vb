@@ -4,7 +4,7 @@ Option Explicit On
 ''' カレンダー（日付を選ぶと mblnOutFlag = True、mdteOutDate）
 ''' </summary>
 Public Class frmMCalender
-    Inherits Form
+    Inherits frmDialogBase
 
     Public mdteInDate As Date = Today
     Public mblnOutFlag As Boolean
@@ -39,11 +39,6 @@ Public Class frmMCalender
 
     Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
         Me.Close()
-    End Sub
-
-    Protected Overrides Sub OnFormClosed(e As FormClosedEventArgs)
-        MyBase.OnFormClosed(e)
-        Me.Owner = Nothing      'Mono は親の残った画面をファイナライザーで破棄すると落ちる
     End Sub
 
 End Class

@@ -4,7 +4,7 @@ Option Explicit On
 ''' 配信店舗選択（Yes : mlstSelTenpo に選んだ店舗）
 ''' </summary>
 Public Class frmMT0510B_配信
-    Inherits Form
+    Inherits frmDialogBase
 
     Public mintInTenpo As Integer
     Public mdtbInTenpo As DataTable
@@ -51,11 +51,6 @@ Public Class frmMT0510B_配信
 
     Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
         Me.DialogResult = DialogResult.Cancel
-    End Sub
-
-    Protected Overrides Sub OnFormClosed(e As FormClosedEventArgs)
-        MyBase.OnFormClosed(e)
-        Me.Owner = Nothing      'Mono は親の残った画面をファイナライザーで破棄すると落ちる
     End Sub
 
 End Class

@@ -4,7 +4,7 @@ Option Explicit On
 ''' マスター検索（mintInMaster 3:店舗 14:担当者 20:特売名称、条件1 はコード範囲・店舗）
 ''' </summary>
 Public Class frmMs_Get
-    Inherits Form
+    Inherits frmDialogBase
 
     '--入力
     Public mintInMaster As Integer
@@ -108,11 +108,6 @@ Public Class frmMs_Get
 
     Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
         Me.Close()
-    End Sub
-
-    Protected Overrides Sub OnFormClosed(e As FormClosedEventArgs)
-        MyBase.OnFormClosed(e)
-        Me.Owner = Nothing      'Mono は親の残った画面をファイナライザーで破棄すると落ちる
     End Sub
 
 End Class

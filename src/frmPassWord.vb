@@ -4,7 +4,7 @@ Option Explicit On
 ''' パスワード入力（ShowDialog 後 mintPassWord、取消は -1）
 ''' </summary>
 Public Class frmPassWord
-    Inherits Form
+    Inherits frmDialogBase
 
     Public mintPassWord As Integer
 
@@ -39,11 +39,6 @@ Public Class frmPassWord
     Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
         mintPassWord = -1
         Me.Close()
-    End Sub
-
-    Protected Overrides Sub OnFormClosed(e As FormClosedEventArgs)
-        MyBase.OnFormClosed(e)
-        Me.Owner = Nothing      'Mono は親の残った画面をファイナライザーで破棄すると落ちる
     End Sub
 
 End Class

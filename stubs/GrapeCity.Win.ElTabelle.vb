@@ -3,7 +3,6 @@
 ' 描画と文字の入力は DataGridView に任せ、アクティブセルの管理と LeaveCell / EnterEdit /
 ' CellNotify の発生はこのクラスが自前で行う。DataGridView の CurrentCell は、DataGridView の
 ' イベント中に変えると例外になるため、BeginInvoke で後から合わせる。
-Option Strict On
 
 Imports System.Collections
 Imports System.ComponentModel

@@ -66,6 +66,12 @@ Public Class ヘッダーTests
                    Assert.Equal(1, gFrmMs_Get.mlngInCond1_From)
                    Assert.Equal("5", frm.txtTOKUBAI.Text)
                    Assert.Equal("夏の特売", frm.txtTOKUBAI_NM.Text)
+                   '一覧から選ぶ
+                   subType(frm.txtTOKUBAI, "7", frm.txtTOKUBAI_NM)
+                   frm.cboTOKUBAI.SelectedIndex = 0
+                   GetType(ComboBox).GetMethod("OnSelectionChangeCommitted", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm.cboTOKUBAI, {EventArgs.Empty})
+                   Assert.Equal("5", frm.txtTOKUBAI.Text)
+                   Assert.Equal("2026/07/31", frm.txtSDate_To.Text)
                End Sub, strSQL:=C_TOKNM)
     End Sub
 
