@@ -84,7 +84,7 @@ Public Module modMT0510B
         Try
             gdtbTENPO = fncGetTable("SELECT CD, NM FROM TENPO WHERE KAISYA = @KAISYA ORDER BY CD", gintIni会社)
         Catch ex As Exception
-            Return gstrMsg店舗未登録 & " の取得エラー" & vbCrLf & ex.Message
+            Return "店舗マスターの取得エラー" & vbCrLf & ex.Message
         End Try
         Return ""
     End Function
