@@ -249,6 +249,7 @@ Namespace GrapeCity.Win.ElTabelle
         Private mblnApplyPending As Boolean     ' CurrentCell の反映待ち
         Private mblnApplying As Boolean         ' 自前で CurrentCell を変えている最中
         Private mblnKeyDone As Boolean          ' ProcessCmdKey で KeyDown を発生済み
+        Private mblnForward As Boolean          ' シート宛てのキーを編集用 TextBox へ送っている最中
         Private mblnInside As Boolean           ' フォーカスがシート（編集用 TextBox を含む）にある
         Private mblnValidated As Boolean        ' Validated イベントの最中
         Private mblnRefocus As Boolean          ' その最中にシートへ Focus() された
@@ -540,12 +541,22 @@ Namespace GrapeCity.Win.ElTabelle
             e.Cancel = True
         End Sub
         ' Mono の DataGridView は入力中のキーを親（フォームの KeyPreview）へ回さないため、ここで回す
+        ' （回した後は DataGridView に渡さない：編集が閉じていると親へもう一度回す）
         Protected Overrides Function ProcessKeyPreview(ByRef m As Message) As Boolean
-            If EditingControl IsNot Nothing AndAlso m.HWnd = EditingControl.Handle AndAlso Parent IsNot Nothing Then
+            If Not mblnForward AndAlso EditingControl IsNot Nothing AndAlso m.HWnd = EditingControl.Handle AndAlso Parent IsNot Nothing Then
                 Dim objArgs() As Object = {m}
-                If CBool(GetType(Control).GetMethod("ProcessKeyPreview", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Parent, objArgs)) Then Return True
+                Return CBool(GetType(Control).GetMethod("ProcessKeyPreview", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Parent, objArgs))
             End If
             Return MyBase.ProcessKeyPreview(m)
+        End Function
+        ' シート宛てのキーは Mono がこの中で編集用 TextBox へも送る。フォームへは回し済みなので、その間は回さない
+        Protected Overrides Function ProcessKeyEventArgs(ByRef m As Message) As Boolean
+            mblnForward = True
+            Try
+                Return MyBase.ProcessKeyEventArgs(m)
+            Finally
+                mblnForward = False
+            End Try
         End Function
         Protected Overrides Function ProcessDataGridViewKey(e As KeyEventArgs) As Boolean   ' DataGridView 独自のキー処理はしない（ProcessCmdKey で処理する）
             Return e.Handled

@@ -231,6 +231,17 @@ INSERT INTO SYOHN (KAISYA, TENPO, CD, NM, BUMON, URITAX, DKIN, UKIN, DKINS, UKIN
         subPump(50)
     End Sub
 
+    ''' <summary>
+    ''' 実際のキー入力と同じ道筋でキーを押す（Mono のメッセージループと同じく PreProcess、残ればコントロールのウィンドウへ）
+    ''' </summary>
+    Public Sub subKeyMsg(ByVal ctl As Control, ByVal key As Keys)
+        Dim msg As Message = Message.Create(ctl.Handle, &H100, New IntPtr(key), IntPtr.Zero)     'WM_KEYDOWN
+        If ctl.PreProcessControlMessage(msg) <> PreProcessControlState.MessageProcessed Then
+            GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ctl, New Object() {msg})
+        End If
+        subPump(50)
+    End Sub
+
     Public Sub subKeyUp(ByVal ctl As Control, ByVal key As Keys)
         GetType(Control).GetMethod("OnKeyUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ctl, {New KeyEventArgs(key)})
     End Sub

@@ -83,10 +83,13 @@ Public Class 実行Tests
                    frm.CntFP.cntFkey_Down_Chk(12)
                    Assert.Contains("特売名称の入力がありません", glstMsg)
                    frm.txtTOKUBAI_NM.Text = "冬の特売"
-                   '配信店舗の選択を取消
-                   subOnDialog(Of frmMT0510B_配信)(Sub(d) d.btnCancel.PerformClick())
-                   frm.CntFP.cntFkey_Down_Chk(12)
+                   '明細の入力中に F12、配信店舗の選択を取消（画面は１度だけ開く）
+                   frm.mrsMEISAI.Focus()
                    subPump(50)
+                   subOnDialog(Of frmMT0510B_配信)(Sub(d) d.btnCancel.PerformClick())
+                   subKeyMsg(frm.mrsMEISAI.EditingControl, Keys.F12)
+                   subPump(300)
+                   Assert.DoesNotContain("予定外の画面: frmMT0510B_配信", glstMsg)
                    Assert.Equal(0, fncQuery("SELECT * FROM TOKNM").Rows.Count)
                    Assert.Equal(2, frm.mrsMEISAI.MaxMRows)
                End Sub)

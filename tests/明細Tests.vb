@@ -114,10 +114,12 @@ Public Class 明細Tests
                    Assert.Equal(C_りんご, CStr(frm.mrsMEISAI(0, "JAN").Value))
                    Assert.Equal("りんご", frm.mrsMEISAI(0, "JAN_NM").Value)
                    Assert.Equal(2, frm.mrsMEISAI.MaxMRows)
-                   'F7 で複数品（りんごは既にある）
+                   'F7 で複数品（りんごは既にある）。チェック欄でシートに押す（選択画面は１度だけ開く）
                    subSelect(0, 1, 2)
-                   frm.CntFP.cntFkey_Down_Chk(7)
-                   subPump(100)
+                   subClick(frm, 0, 8)
+                   subKeyMsg(frm.mrsMEISAI, Keys.F7)
+                   subPump(300)
+                   Assert.DoesNotContain("予定外の画面: mFrmSYOHN_SELECT", glstMsg)
                    Assert.Contains("既に入力されている商品がありました。 " & C_りんご & "  等。" & vbCrLf & "これらは追加登録されません。", glstMsg)
                    With frm.mrsMEISAI
                        Assert.Equal(4, .MaxMRows)
