@@ -39,8 +39,8 @@ Partial Public Class frmMT0510B
 
 
         '担当者初期表示
-        subTANTO_Get(False)
         CntHP.mcntHP_NAME(E社員) = glngIni担当者.ToString()
+        subTANTO_Get(False)
         ' Start-up waits here until the displayed staff code is greater than zero.
         While CLng(CntHP.mcntHP_NAME(E社員)) <= 0
             subTANTO_Get(False)

@@ -10,7 +10,7 @@ Public Class 起動Tests
                    Assert.Equal("テスト商事", fncCtl(frm.CntHP, "lblNAME1").Text)
                    Assert.Equal("1", fncCtl(frm.CntHP, "lblNAME4").Text)
                    Assert.Equal("7", fncCtl(frm.CntHP, "lblNAME6").Text)
-                   Assert.Equal("1", fncCtl(frm.CntHP, "lblNAME8").Text)
+                   Assert.Equal("00001", fncCtl(frm.CntHP, "lblNAME8").Text)
                    Assert.Equal("山田", fncCtl(frm.CntHP, "lblNAME9").Text)
                    Assert.Contains("終了", fncCtl(frm.CntFP, "btnF1").Text)
                    Assert.True(fncCtl(frm.CntFP, "btnF1").Enabled)
