@@ -705,8 +705,8 @@ Partial Public Class frmMT0510B
             Else
                 decPrice = CDec(mrsMEISAI(ii, "UKIN").Value)
             End If
-            ' CDec raises an exception when the rate text is not numeric.
-            decDISCOUNT_RATE = decPrice * CDec(txt値引率.Text) / 100
+            ' A rate text that is empty or not numeric counts as 0, as in txt値引率_Validated.
+            decDISCOUNT_RATE = decPrice * CDec(Val(txt値引率.Text)) / 100
             With gobj共通4Out5In
                 .mdecInData = decDISCOUNT_RATE
                 .mintInType = gint値引端数処理

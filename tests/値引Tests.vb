@@ -55,7 +55,7 @@ Public Class 値引Tests
     End Sub
 
     <Fact>
-    Public Sub 明細なしといいえと値引限度を超える率()
+    Public Sub 明細なしといいえと空の率と値引限度を超える率()
         subRun(Sub(frm)
                    subSale(frm, "12", "冬の特売")
                    frm.CntFP.cntFkey_Down_Chk(6)
@@ -68,6 +68,12 @@ Public Class 値引Tests
                    frm.CntFP.cntFkey_Down_Chk(6)
                    subPump(50)
                    Assert.Equal(120D, gudtMeisai(1).decUKIN)
+                   '空の率は 0 %引
+                   frm.txt値引率.Text = ""
+                   subMsg(DialogResult.Yes)
+                   frm.CntFP.cntFkey_Down_Chk(6)
+                   subPump(50)
+                   Assert.Equal(1000D, gudtMeisai(1).decUKIN)
                    '値引限度 70% を超える率はいいえで戻る
                    subMsg(DialogResult.No)
                    subType(frm.txt値引率, "40", frm.rbn売単価)
