@@ -200,11 +200,12 @@ Public Class frmMT0510B_設定
             End Select
 
 
-            ' Radio buttons are only checked here, never cleared. If several items have intFocus
-            ' above zero, the last one in the loop stays checked, and after F3 an earlier check
-            ' remains when no item has focus set.
+            ' An item without focus set is cleared, so after F3 no earlier check remains. If
+            ' several items have intFocus above zero, the last one in the loop stays checked.
             If gudt項目Data(i).intFocus > 0 Then
                 mrbn(i).Checked = True
+            Else
+                mrbn(i).Checked = False
             End If
         Next i
 
