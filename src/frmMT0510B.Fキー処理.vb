@@ -120,16 +120,16 @@ Partial Public Class frmMT0510B
             txt値引率.Text = "0.00"
             'Ｆキーコントロール
             'キーコントロール
-            mblnFkeyUse(1) = True
-            mblnFkeyUse(3) = True
-            mblnFkeyUse(5) = False
-            mblnFkeyUse(7) = False
+            mblnFkeyUse(F終了) = True
+            mblnFkeyUse(F中止) = True
+            mblnFkeyUse(F取込HT) = False
+            mblnFkeyUse(F商品選択) = False
             mblnFkeyUse(6) = False
             mblnFkeyUse(F検索) = False
             mblnFkeyUse(F実行) = False
             mblnFkeyUse(F担当) = True
             mblnFkeyUse(F設定) = True
-            mblnFkeyUse(9) = False
+            mblnFkeyUse(F対象) = False
             mblnFkeyUse(F対外) = False
             mblnFkeyUse(F削消) = False
             mblnFkeyUse(F削除) = False
@@ -143,9 +143,9 @@ Partial Public Class frmMT0510B
                 End With
             End If
 
-            ' Both arrays are sized from F削消 and cleared, and the read count goes back to 0.
-            ReDim gudtMeisai(F削消 - 1)
-            ReDim gudtEtc(F削消 - 1)
+            ' Both arrays are cleared to 21 elements, and the read count goes back to 0.
+            ReDim gudtMeisai(20)
+            ReDim gudtEtc(20)
             gintReadMax = 0
 
         End If
@@ -216,7 +216,7 @@ Partial Public Class frmMT0510B
 
 
     ''' <summary>
-    ''' Pressing the mouse on keys 1, 3, F担当, 6 or F対外 turns off text-box exit checks and the staff
+    ''' Pressing the mouse on keys F終了, F中止, F担当, 6 or F対外 turns off text-box exit checks and the staff
     ''' lookup. Leaving a field to click these keys then does not trigger validation. Releasing the
     ''' mouse turns the checks back on.
     ''' </summary>
@@ -225,7 +225,7 @@ Partial Public Class frmMT0510B
             mblnChk_Cancel = False
             NnsTextBox.NnsTextBox.NnsExitCheckSh = True
         Else
-            If 1 = intI Or 3 = intI Or _
+            If F終了 = intI Or F中止 = intI Or _
                 F担当 = intI Or 6 = intI Or F対外 = intI Then
                 NnsTextBox.NnsTextBox.NnsExitCheckSh = False
                 mblnChk_Cancel = True
@@ -235,10 +235,10 @@ Partial Public Class frmMT0510B
 
     Private Sub CntFP_cntFkey_Down(ByVal e As Integer) Handles CntFP.cntFkey_Down
         Select Case e
-            Case 1  'endボタン
+            Case F終了  'endボタン
                 Me.Close()
                 Exit Sub
-            Case 3
+            Case F中止
                 sub画面初期化(False)
                 With CntFP
                     .mcntFPstrMsg = ""
@@ -246,10 +246,10 @@ Partial Public Class frmMT0510B
                 End With
                 subSetFocus_KeyControl()
 
-            Case 5
+            Case F取込HT
                 subReadHTdata()
 
-            Case 7
+            Case F商品選択
                 Dim frmSelect As New frmSYOHN_SELECT.mFrmSYOHN_SELECT
                 With frmSelect
                     .CommDB = gobjCommDB
@@ -282,8 +282,8 @@ Partial Public Class frmMT0510B
                     mrsMEISAI.Focus()
                     mrsMEISAI.ActiveMRowIndex = intCNT - 1
                     mrsMEISAI.ActiveCellKey = "NEW_DKIN"
-                    mrsMEISAI.KeyAction(CType(18, MKeyAction))
-                    mrsMEISAI.KeyAction(CType(16, MKeyAction))
+                    mrsMEISAI.KeyAction(MKeyAction.NextCell)
+                    mrsMEISAI.KeyAction(MKeyAction.PreviousCell)
 
                 End If
                 frmSelect = Nothing
@@ -291,7 +291,7 @@ Partial Public Class frmMT0510B
             Case 6
                 '新売価設定
                 Set値引額()
-            Case 12
+            Case F実行
                 '対外配信実行
                 If mblnDoubleAction = True Then Exit Sub
                 Me.CntFP.Focus()
@@ -303,13 +303,13 @@ Partial Public Class frmMT0510B
                 mblnDoubleAction = False
 
 
-            Case 13
+            Case F担当
                 mblnChk_Cancel = False
                 fnc検索ByMasterGet(-14, Nothing)
                 CntFP.cntsubFP_Disp(E初期化)
                 subSetFocus_KeyControl()
 
-            Case 17
+            Case F設定
                 Dim 設定 As New frmMT0510B_設定
                 設定.ShowDialog()
 
@@ -327,13 +327,13 @@ Partial Public Class frmMT0510B
                 subSetFocus_KeyControl()
 
 
-            Case 9
+            Case F対象
                 Sub全対象()
-            Case 10
+            Case F対外
                 Sub全対象外()
-            Case 21
+            Case F削消
                 Sub全削除取消()
-            Case 22
+            Case F削除
                 Sub全削除()
         End Select
     End Sub
@@ -373,28 +373,28 @@ Partial Public Class frmMT0510B
                 Me.lbl処理区分.Text = gstr新規処理
                 lbl処理区分.ForeColor = gcolF新規
                 Me.lbl処理区分.Text = gstr新規処理
-                mrsMEISAI.EditType = CType(1, EditType)
+                mrsMEISAI.EditType = EditType.Normal
             Case 処理Mode.変更
                 Me.BackColor = gcolB変更
                 Me.pnlKey.BackColor = gcolB変更
                 Me.lbl処理区分.Text = gstr新規処理
                 lbl処理区分.ForeColor = gcolF変更
                 Me.lbl処理区分.Text = gstr変更処理
-                mrsMEISAI.EditType = CType(1, EditType)
+                mrsMEISAI.EditType = EditType.Normal
             Case 処理Mode.削除
                 Me.BackColor = gcolB削除
                 Me.pnlKey.BackColor = gcolB削除
                 Me.lbl処理区分.Text = gstr新規処理
                 lbl処理区分.ForeColor = gcolF削除
                 Me.lbl処理区分.Text = gstr削除処理
-                mrsMEISAI.EditType = CType(2, EditType)
+                mrsMEISAI.EditType = EditType.ReadOnly
             Case 処理Mode.Free
                 Me.BackColor = gcolBフリー
                 Me.pnlKey.BackColor = gcolBフリー
                 Me.lbl処理区分.Text = ""
                 lbl処理区分.ForeColor = gcolBフリー
                 Me.lbl処理区分.Text = ""
-                mrsMEISAI.EditType = CType(1, EditType)
+                mrsMEISAI.EditType = EditType.Normal
         End Select
 
     End Sub
@@ -403,18 +403,18 @@ Partial Public Class frmMT0510B
     ''' </summary>
     Private Sub sub処理区分Fkey設定(ByVal enmMode As 処理Mode)
 
-        ' Every key gets reset first, then enabled again according to the mode. Keys 9 and F対外
+        ' Every key gets reset first, then enabled again according to the mode. Keys F対象 and F対外
         ' appear only when gobjTOKBI.mblnTAISYO_Add is True.
-        mblnFkeyUse(1) = False
+        mblnFkeyUse(F終了) = False
 
-        mblnFkeyUse(3) = True
+        mblnFkeyUse(F中止) = True
         mblnFkeyUse(6) = False
         mblnFkeyUse(6) = False
         mblnFkeyUse(F検索) = False
         mblnFkeyUse(F実行) = True
         mblnFkeyUse(F担当) = False
         mblnFkeyUse(F設定) = False
-        mblnFkeyUse(9) = False
+        mblnFkeyUse(F対象) = False
         mblnFkeyUse(F対外) = False
         mblnFkeyUse(F削消) = False
         mblnFkeyUse(F削除) = False
@@ -423,22 +423,22 @@ Partial Public Class frmMT0510B
 
             ' Free is handled like 新規 here.
             Case 処理Mode.新規, 処理Mode.Free
-                mblnFkeyUse(5) = True
-                mblnFkeyUse(7) = True
+                mblnFkeyUse(F取込HT) = True
+                mblnFkeyUse(F商品選択) = True
                 mblnFkeyUse(6) = True
                 If gobjTOKBI.mblnTAISYO_Add = True Then
-                    mblnFkeyUse(9) = True
+                    mblnFkeyUse(F対象) = True
                     mblnFkeyUse(F対外) = True
                 End If
                 mblnFkeyUse(F削消) = True
                 mblnFkeyUse(F削除) = True
 
             Case 処理Mode.変更
-                mblnFkeyUse(5) = False
-                mblnFkeyUse(7) = True
+                mblnFkeyUse(F取込HT) = False
+                mblnFkeyUse(F商品選択) = True
                 mblnFkeyUse(6) = True
                 If gobjTOKBI.mblnTAISYO_Add = True Then
-                    mblnFkeyUse(9) = True
+                    mblnFkeyUse(F対象) = True
                     mblnFkeyUse(F対外) = True
                 End If
 
@@ -446,8 +446,8 @@ Partial Public Class frmMT0510B
                 mblnFkeyUse(F削除) = True
 
             Case 処理Mode.削除
-                mblnFkeyUse(5) = False
-                mblnFkeyUse(7) = False
+                mblnFkeyUse(F取込HT) = False
+                mblnFkeyUse(F商品選択) = False
                 mblnFkeyUse(6) = False
         End Select
 

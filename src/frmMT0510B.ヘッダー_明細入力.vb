@@ -155,7 +155,7 @@ Partial Public Class frmMT0510B
 
         'ガイダンス表示
         CntFP.mcntFPstrMsg = gudt項目Data(I).strMemo1
-        CntFP.cntsubFP_Disp(5)
+        CntFP.cntsubFP_Disp(E表示)
     End Sub
 
 #End Region
@@ -164,7 +164,7 @@ Partial Public Class frmMT0510B
 
     Private Sub txt値引率_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt値引率.Enter
         CntFP.mcntFPstrMsg = "値引率を設定して下さい。一括値引操作で適用されます。"
-        CntFP.cntsubFP_Disp(5)
+        CntFP.cntsubFP_Disp(E表示)
     End Sub
     Private Sub txt値引率_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles txt値引率.MouseClick
         txt値引率.SelectAll()
@@ -197,7 +197,7 @@ Partial Public Class frmMT0510B
 
     Private Sub rbn_Enter(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rbn売単価.Enter, rbn定価.Enter
         CntFP.mcntFPstrMsg = "値引計算の対象を選択して下さい。一括値引操作で適用されます。"
-        CntFP.cntsubFP_Disp(5)
+        CntFP.cntsubFP_Disp(E表示)
     End Sub
 
     Private Sub rbn_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles rbn定価.KeyDown, rbn売単価.KeyDown
@@ -336,9 +336,9 @@ Partial Public Class frmMT0510B
         intRow = mrsMEISAI.ActiveMRowIndex
         intCol = e.Position.Column
         Select Case e.Name
-            Case F対外
+            Case 10
 
-            Case F検索
+            Case 11     'チェックセルのクリック
                 Select Case intCol
                     ' Columns 8 and 9 toggle the exclusion and delete checkboxes between 0 and 1.
                     ' Each change is mirrored into gudtMeisai at row + 1 so the array stays in
@@ -386,11 +386,11 @@ Partial Public Class frmMT0510B
                 CntFP.mcntFPstrMsg = "この" & mXml画面定義.XmlSYOHN & "を特売の対象外とする場合、チェックしてください"
         End Select
 
-        CntFP.cntsubFP_Disp(5)
+        CntFP.cntsubFP_Disp(E表示)
 
         ' F5 is disabled once the list holds more than the blank input row.
         If 1 < mrsMEISAI.MaxMRows Then
-            mblnFkeyUse(5) = False
+            mblnFkeyUse(F取込HT) = False
             subFkey_Function()
         End If
 

@@ -95,7 +95,7 @@ Partial Public Class frmMT0510B
         arrList_Same = New List(Of Long)
 
         CntFP.mcntFPstrMsg = "ハンディーの売価変更データを取込み中・・・"
-        CntFP.cntsubFP_Disp(5)
+        CntFP.cntsubFP_Disp(E表示)
         CntFP.Refresh()
 
         'リターン値初期化
@@ -103,8 +103,6 @@ Partial Public Class frmMT0510B
 
         ' Using closes the file even when the loop exits on an error.
         Using MyFile As New Microsoft.VisualBasic.FileIO.TextFieldParser(strFileName)
-            Dim intI As Integer
-
             MyFile.TextFieldType = FileIO.FieldType.FixedWidth
             MyFile.TrimWhiteSpace = False
 
@@ -192,13 +190,13 @@ Partial Public Class frmMT0510B
 
         ' Clears the progress message shown during the import.
         CntFP.mcntFPstrMsg = ""
-        CntFP.cntsubFP_Disp(5)
+        CntFP.cntsubFP_Disp(E表示)
 
         If arrList_Same.Count > 0 Then
             ' This replaces any unregistered-product message set in the loop, and only the first
             ' skipped code is shown before "等".
             strMsg = "既に入力されている" & mXml画面定義.XmlSYOHN &
-            "がありました。 " & CStr(arrList_Same(0).ToString) & "  等。" & vbCrLf &
+            "がありました。 " & arrList_Same(0).ToString & "  等。" & vbCrLf &
             "これらは追加登録されません。" & vbCrLf
         End If
 
@@ -299,25 +297,25 @@ Partial Public Class frmMT0510B
             .mcntFP_Init()
 
             .mcntFPintF_FUNC(0) = True
-            .mcntFPintF_FUNC(1) = True
-            .mcntFPstrL_NAME(1) = "F1"
-            .mcntFPstrB_NAME(1) = "終了"
+            .mcntFPintF_FUNC(F終了) = True
+            .mcntFPstrL_NAME(F終了) = "F1"
+            .mcntFPstrB_NAME(F終了) = "終了"
             '以下二行必ず"弱い色"⇒".mcntFPcolBColor"
-            .mcntFPcolBColor(1) = Color.LightCoral
-            .mcntFPcolFColor(1) = Color.Black  '文字色
+            .mcntFPcolBColor(F終了) = Color.LightCoral
+            .mcntFPcolFColor(F終了) = Color.Black  '文字色
 
             '外部変更時は色変える　（ほぼFalseのとき）
-            .mcntFPintF_FUNC(3) = False
-            .mcntFPstrL_NAME(3) = "F3"
-            .mcntFPstrB_NAME(3) = "中止"
-            .mcntFPcolBColor(3) = Color.LightPink '背景色
-            .mcntFPcolFColor(3) = Color.Red       '文字色
+            .mcntFPintF_FUNC(F中止) = False
+            .mcntFPstrL_NAME(F中止) = "F3"
+            .mcntFPstrB_NAME(F中止) = "中止"
+            .mcntFPcolBColor(F中止) = Color.LightPink '背景色
+            .mcntFPcolFColor(F中止) = Color.Red       '文字色
 
-            .mcntFPintF_FUNC(5) = False
-            .mcntFPstrL_NAME(5) = "F5"
-            .mcntFPstrB_NAME(5) = "HT取込"
-            .mcntFPcolBColor(5) = gcolBフリー    '背景色
-            .mcntFPcolFColor(5) = gcolF取込HT   '文字色
+            .mcntFPintF_FUNC(F取込HT) = False
+            .mcntFPstrL_NAME(F取込HT) = "F5"
+            .mcntFPstrB_NAME(F取込HT) = "HT取込"
+            .mcntFPcolBColor(F取込HT) = gcolBフリー    '背景色
+            .mcntFPcolFColor(F取込HT) = gcolF取込HT   '文字色
 
             .mcntFPintF_FUNC(6) = False
             .mcntFPstrL_NAME(6) = "F6"
@@ -325,17 +323,17 @@ Partial Public Class frmMT0510B
             .mcntFPcolBColor(6) = gcolB印字     '背景色
             .mcntFPcolFColor(6) = gcolF印字          '文字色
 
-            .mcntFPintF_FUNC(7) = False
-            .mcntFPstrL_NAME(7) = "F7"
-            .mcntFPstrB_NAME(7) = mXml画面定義.XmlSYOHN
-            .mcntFPcolBColor(7) = Color.LightGray    '背景色
-            .mcntFPcolFColor(7) = Color.Black          '文字色
+            .mcntFPintF_FUNC(F商品選択) = False
+            .mcntFPstrL_NAME(F商品選択) = "F7"
+            .mcntFPstrB_NAME(F商品選択) = mXml画面定義.XmlSYOHN
+            .mcntFPcolBColor(F商品選択) = Color.LightGray    '背景色
+            .mcntFPcolFColor(F商品選択) = Color.Black          '文字色
 
-            .mcntFPintF_FUNC(9) = False
-            .mcntFPstrL_NAME(9) = "F9"
-            .mcntFPstrB_NAME(9) = "全対象"
-            .mcntFPcolBColor(9) = gcolB変更   '背景色
-            .mcntFPcolFColor(9) = gcolF変更       '文字色
+            .mcntFPintF_FUNC(F対象) = False
+            .mcntFPstrL_NAME(F対象) = "F9"
+            .mcntFPstrB_NAME(F対象) = "全対象"
+            .mcntFPcolBColor(F対象) = gcolB変更   '背景色
+            .mcntFPcolFColor(F対象) = gcolF変更       '文字色
 
             '外部変更時は色変える
             .mcntFPintF_FUNC(F対外) = False
@@ -410,16 +408,14 @@ Partial Public Class frmMT0510B
         With mrsMEISAI
             Dim asRowColor(1) As Color
             asRowColor(0) = Color.White
-            asRowColor(1) = Color.FromArgb(CType(CType(192, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer)) '保存色
+            asRowColor(1) = Color.FromArgb(192, 255, 255) '保存色
             '偶数行指定
             .AlternateMRowColor = True
             .MRowColorPattern = asRowColor
 
             'Return キーでの行追加 を bypass
             Dim actFlg(0) As MKeyAction
-            ' The value given to Return is the integer 22 from the F削除 constant, converted to
-            ' MKeyAction, so changing that constant changes what Return does in the grid.
-            actFlg(0) = F削除
+            actFlg(0) = MKeyAction.NextInputCell
             .Shortcuts.Add(System.Windows.Forms.Keys.Return, actFlg)
 
             '個別セット

@@ -394,8 +394,8 @@ Partial Public Class frmMT0510B
                 Select Case intMaster
                     '担当
                     Case -14
-                        CntHP.mcntHP_NAME(8) = .mlngOutCD.ToString
-                        ' For staff, the code goes into header name slot 8 and the value is
+                        CntHP.mcntHP_NAME(E社員) = .mlngOutCD.ToString
+                        ' For staff, the code goes into the header's staff code slot and the value is
                         ' checked through subTANTO_Get. Every other master just moves focus to the
                         ' next control.
                         mblnChk_Cancel = False   '直接入力CHECKへ

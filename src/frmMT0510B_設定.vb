@@ -80,24 +80,24 @@ Public Class frmMT0510B_設定
 
         'ファンクションキーの表示設定
         Me.CntFP.mcntFPintF_FUNC(0) = True
-        Me.CntFP.mcntFPintF_FUNC(1) = True
+        Me.CntFP.mcntFPintF_FUNC(F終了) = True
 
-        Me.CntFP.mcntFPstrL_NAME(1) = "F1"
-        Me.CntFP.mcntFPstrB_NAME(1) = "終了"
-        Me.CntFP.mcntFPcolBColor(1) = Color.LightCoral
-        Me.CntFP.mcntFPcolFColor(1) = Color.Black
+        Me.CntFP.mcntFPstrL_NAME(F終了) = "F1"
+        Me.CntFP.mcntFPstrB_NAME(F終了) = "終了"
+        Me.CntFP.mcntFPcolBColor(F終了) = Color.LightCoral
+        Me.CntFP.mcntFPcolFColor(F終了) = Color.Black
 
-        Me.CntFP.mcntFPintF_FUNC(3) = True
-        Me.CntFP.mcntFPstrL_NAME(3) = "F3"
-        Me.CntFP.mcntFPstrB_NAME(3) = "中止"
-        Me.CntFP.mcntFPcolBColor(3) = Color.LightPink
-        Me.CntFP.mcntFPcolFColor(3) = Color.Red
+        Me.CntFP.mcntFPintF_FUNC(F中止) = True
+        Me.CntFP.mcntFPstrL_NAME(F中止) = "F3"
+        Me.CntFP.mcntFPstrB_NAME(F中止) = "中止"
+        Me.CntFP.mcntFPcolBColor(F中止) = Color.LightPink
+        Me.CntFP.mcntFPcolFColor(F中止) = Color.Red
 
-        Me.CntFP.mcntFPintF_FUNC(12) = True
-        Me.CntFP.mcntFPstrL_NAME(12) = "F12"
-        Me.CntFP.mcntFPstrB_NAME(12) = "実行"
-        Me.CntFP.mcntFPcolBColor(12) = Color.WhiteSmoke
-        Me.CntFP.mcntFPcolFColor(12) = Color.DarkGreen
+        Me.CntFP.mcntFPintF_FUNC(F実行) = True
+        Me.CntFP.mcntFPstrL_NAME(F実行) = "F12"
+        Me.CntFP.mcntFPstrB_NAME(F実行) = "実行"
+        Me.CntFP.mcntFPcolBColor(F実行) = Color.WhiteSmoke
+        Me.CntFP.mcntFPcolFColor(F実行) = Color.DarkGreen
 
         Dim i As Integer
 
@@ -107,7 +107,7 @@ Public Class frmMT0510B_設定
             Me.Fkey(i) = Me.CntFP.mcntFPintF_FUNC(i)
         Next 'i
 
-        Me.CntFP.cntsubFP_Disp(1)
+        Me.CntFP.cntsubFP_Disp(E初期化)
 
         sub処理開始()
 
