@@ -155,8 +155,7 @@ Partial Public Class frmMT0510B
     End Sub
 
     Private Sub frmMT0510_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
-        Dim kcd As System.Windows.Forms.Keys = e.KeyCode
-        Select Case kcd
+        Select Case e.KeyCode
 
             ' While Shift is held, the function bar shows the Shift key labels. Releasing Shift
             ' restores the normal labels.
@@ -342,7 +341,7 @@ Partial Public Class frmMT0510B
         '呼出し元Xmlデータ
         Dim XmlFile As String = gstrAPL_PATH & C_FILE_MyXML
         ' Passing False overwrites the file, which is written in the system default encoding.
-        Dim XmlReader As New IO.StreamWriter(XmlFile, False, System.Text.Encoding.Default)
+        Dim XmlWriter As New IO.StreamWriter(XmlFile, False, System.Text.Encoding.Default)
 
         Dim XmlSerializer As New System.Xml.Serialization.XmlSerializer(GetType(XmlData))
 
@@ -356,8 +355,8 @@ Partial Public Class frmMT0510B
         mXml画面定義.Xml適用時刻_From = fncMake1Line(gudt項目Data(7))
         mXml画面定義.Xml適用時刻_To = fncMake1Line(gudt項目Data(8))
 
-        XmlSerializer.Serialize(XmlReader, mXml画面定義)
-        XmlReader.Close()
+        XmlSerializer.Serialize(XmlWriter, mXml画面定義)
+        XmlWriter.Close()
 
     End Sub
 
@@ -471,7 +470,7 @@ Partial Public Class frmMT0510B
         lngTantoCD = CLng(CntHP.mcntHP_NAME(E社員))
         '初期表示
         gobjTanto.mintKAISYA = gintIni会社
-        gobjTanto.mlngCD = CLng(lngTantoCD)
+        gobjTanto.mlngCD = lngTantoCD
         blnFLG = gobjTanto.fncTANTO_Check()
         If blnFLG = True Then
             If blnCheck = False Then
@@ -543,8 +542,6 @@ Partial Public Class frmMT0510B
         Dim intTENPO() As Integer
         Dim intTENPO_CNT As Integer
         Dim strMsg As String = ""
-        Dim strWk As String = ""
-        Dim intSYORI_COUNT As Integer = 0
 
         ' This stays True on every early exit below. The F12 handler resets it once this function
         ' returns, and until then a repeated F12 press is ignored.
@@ -670,7 +667,7 @@ Partial Public Class frmMT0510B
     Private Sub Set値引額()
         Dim decWK As Decimal
         Dim decPrice As Decimal
-        Dim decDISCOUNT_RATE As Decimal
+        Dim dec値引額 As Decimal
         Dim intBUMON As Integer
         Dim strMSG設定 As String = ""
         Dim strMSG単価 As String
@@ -706,9 +703,9 @@ Partial Public Class frmMT0510B
                 decPrice = CDec(mrsMEISAI(ii, "UKIN").Value)
             End If
             ' A rate text that is empty or not numeric counts as 0, as in txt値引率_Validated.
-            decDISCOUNT_RATE = decPrice * CDec(Val(txt値引率.Text)) / 100
+            dec値引額 = decPrice * CDec(Val(txt値引率.Text)) / 100
             With gobj共通4Out5In
-                .mdecInData = decDISCOUNT_RATE
+                .mdecInData = dec値引額
                 .mintInType = gint値引端数処理
                 .mintInKETA = 0
                 .sub4Out5In()

@@ -47,7 +47,7 @@ Partial Public Class frmMT0510B
         ' Once every field is filled, the store code must also exist in the store table.
         If fncGetNM_MyTable(gdtbTENPO, CInt(txtTenpo.Text)) = "未登録" Then
             strMsg = mXml画面定義.XmlTENPO & "番号の登録がありません"
-            I = 2
+            I = KeyCtrl.店舗
         End If
         If strMsg <> "" Then
             MessageBox.Show(strMsg, "確認", MessageBoxButtons.OK, MessageBoxIcon.Warning)
@@ -103,7 +103,7 @@ Partial Public Class frmMT0510B
         mblnChk_Cancel = True
         For I = 2 To 8
             ' Focus goes to the first header field flagged in the settings. If none is flagged, it
-            ' goes to the sale number (index 3).
+            ' goes to the sale number.
             If (0 < gudt項目Data(I).intFocus) Then
                 mctrlKey(I).Focus()
                 mblnChk_Cancel = False
@@ -111,7 +111,7 @@ Partial Public Class frmMT0510B
             End If
         Next
 
-        mctrlKey(3).Focus()
+        mctrlKey(KeyCtrl.特売番号).Focus()
         mblnChk_Cancel = False
     End Sub
     ''' <summary>
@@ -248,11 +248,11 @@ Partial Public Class frmMT0510B
     End Sub
 
     Private Sub txtTOKUBAI_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtTOKUBAI.DoubleClick, lbl特売CD.Click
-        Dim lngCtrlIndex As Integer
+        Dim intControlIndex As Integer
         Dim lngCD As Long
 
-        lngCtrlIndex = 20
-        lngCD = fnc検索ByMasterGet(lngCtrlIndex, txtTOKUBAI_NM)
+        intControlIndex = 20
+        lngCD = fnc検索ByMasterGet(intControlIndex, txtTOKUBAI_NM)
         ' A return of -1 means nothing was picked, and the typed sale number is kept.
         If -1 < lngCD Then
             txtTOKUBAI.Text = lngCD.ToString
@@ -345,19 +345,19 @@ Partial Public Class frmMT0510B
                     ' step with the grid.
                     Case 8
                         If CInt(mrsMEISAI(intRow, "ChkTaisyo").Value) = 0 Then
-                            mrsMEISAI(intRow, "ChkTaisyo").Value = CObj(1)
-                            gudtMeisai(intRow + 1).intTAISYO = CInt(1)
+                            mrsMEISAI(intRow, "ChkTaisyo").Value = 1
+                            gudtMeisai(intRow + 1).intTAISYO = 1
                         Else
-                            mrsMEISAI(intRow, "ChkTaisyo").Value = CObj(0)
-                            gudtMeisai(intRow + 1).intTAISYO = CInt(0)
+                            mrsMEISAI(intRow, "ChkTaisyo").Value = 0
+                            gudtMeisai(intRow + 1).intTAISYO = 0
                         End If
                     Case 9
                         If CInt(mrsMEISAI(intRow, "chkDelete").Value) = 0 Then
-                            mrsMEISAI(intRow, "chkDelete").Value = CObj(1)
-                            gudtMeisai(intRow + 1).intchkDelete = CInt(1)
+                            mrsMEISAI(intRow, "chkDelete").Value = 1
+                            gudtMeisai(intRow + 1).intchkDelete = 1
                         Else
-                            mrsMEISAI(intRow, "chkDelete").Value = CObj(0)
-                            gudtMeisai(intRow + 1).intchkDelete = CInt(0)
+                            mrsMEISAI(intRow, "chkDelete").Value = 0
+                            gudtMeisai(intRow + 1).intchkDelete = 0
                         End If
                 End Select
         End Select
@@ -490,9 +490,9 @@ Partial Public Class frmMT0510B
         Dim decUKIN As Decimal
         Dim intMrow As Integer
         Dim intcnt As Integer
-        Dim intまでの値引率 As Integer
-        Dim intまでの上代 As Decimal
-        Dim intまでの下代 As Integer
+        Dim int最大値引率 As Integer
+        Dim dec上代 As Decimal
+        Dim int値引率 As Integer
 
         Dim objResult As DialogResult
         Dim strMsg As String
@@ -549,21 +549,21 @@ Partial Public Class frmMT0510B
                 gudtMeisai(intMrow + 1).decDKIN = CDec(mrsMEISAI.ActiveCell.Text)
 
             Case "NEW_UKIN"
-                intまでの上代 = CDec(mrsMEISAI(intMrow, "UKIN").Value)
+                dec上代 = CDec(mrsMEISAI(intMrow, "UKIN").Value)
                 ' The allowed discount is the complement of gintLimit. For example, a limit of 70
                 ' allows up to 30 percent.
-                intまでの値引率 = 100 - gintLimit
+                int最大値引率 = 100 - gintLimit
                 ' The discount-limit prompt only runs when NnsTextBox.NnsExitCheckSh is set.
                 ' Otherwise the new price is stored unchecked.
                 If NnsTextBox.NnsTextBox.NnsExitCheckSh Then
-                    If CDec(0) < intまでの上代 Then
+                    If 0 < dec上代 Then
                         ' The discount is rounded to a whole percent. For example, list price 200
                         ' and new price 150 give (200 - 150) / 200 * 100 = 25. The positive-price
                         ' guard above prevents a division by zero.
-                        intまでの下代 = CInt((intまでの上代 - CDec(mrsMEISAI.ActiveCell.Text)) / intまでの上代 * 100)
-                        If intまでの下代 > intまでの値引率 Then
-                            strMsg = "値引率 = " & Strings.StrConv(intまでの下代.ToString, VbStrConv.Wide) & "％です。" & vbCrLf _
-                                     & "値引限度率（" & Strings.StrConv(intまでの値引率.ToString, VbStrConv.Wide) & "％）以上になりますが よろしいですか？"
+                        int値引率 = CInt((dec上代 - CDec(mrsMEISAI.ActiveCell.Text)) / dec上代 * 100)
+                        If int値引率 > int最大値引率 Then
+                            strMsg = "値引率 = " & Strings.StrConv(int値引率.ToString, VbStrConv.Wide) & "％です。" & vbCrLf _
+                                     & "値引限度率（" & Strings.StrConv(int最大値引率.ToString, VbStrConv.Wide) & "％）以上になりますが よろしいですか？"
                             objResult = MessageBox.Show(strMsg, "確認",
                                                         MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button2)
                             If objResult <> DialogResult.Yes Then
@@ -619,7 +619,7 @@ Partial Public Class frmMT0510B
             subSet_MeisaiArray(intMRow, .mudtSYOHN(0))
             ' A zero sale cost defaults to the master cost, so the user only edits it when it
             ' differs.
-            If CDec(mrsMEISAI(intMRow, "NEW_DKIN").Value) = CDec(0) Then
+            If CDec(mrsMEISAI(intMRow, "NEW_DKIN").Value) = 0 Then
                 mrsMEISAI(intMRow, "NEW_DKIN").Value = mrsMEISAI(intMRow, "DKIN").Value
             End If
 

@@ -264,8 +264,7 @@ Partial Public Class frmMT0510B
             .txtSTIME_From.Tag = KeyCtrl.適用時刻_From
             .txtSTIME_To.Tag = KeyCtrl.適用時刻_To
 
-            ' Slots 2 to 8 match the gudt項目Data indices used in subXml_to_項目Data. mctrlKey is
-            ' declared unsized, so it must already hold at least 9 elements when this runs.
+            ' Slots 2 to 8 match the gudt項目Data indices used in subXml_to_項目Data.
             mctrlKey(2) = .txtTenpo
             mctrlKey(3) = .txtTOKUBAI
             mctrlKey(4) = .txtTOKUBAI_NM

@@ -65,7 +65,7 @@ Partial Public Class frmMT0510B
         Dim ii As Integer
         Dim i As Integer
         Dim k As Integer
-        Dim j As Long
+        Dim lngJAN As Long
         Dim j1 As Integer
         Dim strMsg As String = ""
 
@@ -81,11 +81,11 @@ Partial Public Class frmMT0510B
 
         For ii = i To k
 
-            j = CLng(mrsMEISAI(ii, "JAN").Value)
+            lngJAN = CLng(mrsMEISAI(ii, "JAN").Value)
 
             For j1 = 0 To mrsMEISAI.MaxMRows - 1
                 If ii <> j1 Then
-                    If j = CLng(mrsMEISAI(j1, "JAN").Value) Then
+                    If lngJAN = CLng(mrsMEISAI(j1, "JAN").Value) Then
                         strMsg = String.Format("{0}行目と {1}行目の" & mXml画面定義.XmlSYOHN & "コードが同じです", ii + 1, j1 + 1)
                         MessageBox.Show(strMsg, "確認", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                         ' This returns the other row of the pair, not the row being checked, and
@@ -454,13 +454,13 @@ Partial Public Class frmMT0510B
                 txtTOKUBAI_NM.Text = ""
                 '20110610 他画面より自動採番時セット
                 '自動採番時かつ日付Fromが設定されていない時本日の日付をセット
-                If (1 = fncCheck_CInt(gudt項目Data(5).strNewSet)) Then
+                If (1 = fncCheck_CInt(gudt項目Data(KeyCtrl.適用日付_From).strNewSet)) Then
                     txtSDate_From.Text = Format(Today(), "yyyy/MM/dd")
                     txtSDate_To.Text = Format(Today(), "yyyy/MM/dd")
                 End If
                 '20140804 '0000を付け加えた挿入方をやめ、外部変数の後ろに空白を付け加えた挿入方に変更
-                txtSTIME_From.Text = gudt項目Data(7).strNewSet.Trim
-                txtSTIME_To.Text = gudt項目Data(8).strNewSet.Trim
+                txtSTIME_From.Text = gudt項目Data(KeyCtrl.適用時刻_From).strNewSet.Trim
+                txtSTIME_To.Text = gudt項目Data(KeyCtrl.適用時刻_To).strNewSet.Trim
             End With
         End If
 

@@ -115,7 +115,7 @@ Public Class frmMT0510B_設定
 #End Region
 
 #Region "キー制御"
-    Private Sub FrmMT1205_設定_KeyDown(ByVal sender As System.Object, _
+    Private Sub frmMT0510_設定_KeyDown(ByVal sender As System.Object, _
                                           ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
 
         If e.KeyCode >= Keys.F1 And e.KeyCode <= Keys.F12 Then
@@ -182,7 +182,6 @@ Public Class frmMT0510B_設定
 
     Private Sub subLoad設定()
         Dim i As Integer
-        Dim intWork As Integer
 
         ' Slots 2 to 8 map to the controls numbered 3 to 9. Slots 0 and 1 stay Nothing, so these
         ' loops must not start below 2.
@@ -190,7 +189,6 @@ Public Class frmMT0510B_設定
             Call subSetComboBox(mcboUse(i), gudt項目Data(i).intLevel)
             Call subSetComboBox(mcboInit(i), gudt項目Data(i).intInit)
 
-            intWork = fncCheck_CInt(gudt項目Data(i).strNewSet.Trim)
             Select Case i
                 Case 2
                     mtxtValue(i).Text = CStr(gintIni店舗)
